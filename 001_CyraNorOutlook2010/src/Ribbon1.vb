@@ -60,20 +60,24 @@ Public Class Ribbon1
 
         If Len(Trim(strCRUrl)) <= 0 Then
             MessageBox.Show("CyraNor configuration information has not been entered.", "CyraNor")
+            If boolLog = True Then sw.Close()
             Exit Sub
         End If
 
         If Len(Trim(strCRUserID)) <= 0 Then
             MessageBox.Show("CyraNor configuration information has not been entered.", "CyraNor")
+            If boolLog = True Then sw.Close()
             Exit Sub
         End If
         If Len(Trim(strPassword)) <= 0 Then
             MessageBox.Show("CyraNor configuration information has not been entered.", "CyraNor")
+            If boolLog = True Then sw.Close()
             Exit Sub
         End If
 
         If Len(Trim(strCRNoteType)) <= 0 Then
             MessageBox.Show("CyraNor configuration information has not been entered.", "CyraNor")
+            If boolLog = True Then sw.Close()
             Exit Sub
         End If
         ' A trailing slash is ensured before the page name is appended. For example, "server/cr"
