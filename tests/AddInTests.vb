@@ -82,6 +82,7 @@ Public Class AddInTests
         Assert.Equal({"CyraNor configuration information has not been entered."}, Click(New MailItem("ann@example.com", "The whole mail.")))
         Configure("http://localhost:8085/CyraNor", "")
         Assert.Equal({"CyraNor configuration information has not been entered."}, Click())
+        Assert.Contains("Note Type: ", File.ReadAllText(logPath & "\CROutlookLog.txt"))
         Assert.Equal(count, TestServer.Notes().Count)
     End Sub
 
@@ -116,8 +117,31 @@ Public Class AddInTests
     End Sub
 
     <Fact>
-    Public Sub ABodyHoldingTheEndOfACdataSectionArrivesWhole()
+    Public Sub AReplyCutOffBeforeItsClosingTagShowsNothing()
+        Dim listener As New System.Net.HttpListener()
+        listener.Prefixes.Add("http://localhost:8086/")
+        listener.Start()
+        listener.BeginGetContext(Sub(result)
+                                     Dim context As System.Net.HttpListenerContext = listener.EndGetContext(result)
+                                     Dim reply As Byte() = System.Text.Encoding.UTF8.GetBytes("<CRResponse>Note added")
+                                     context.Response.OutputStream.Write(reply, 0, reply.Length)
+                                     context.Response.Close()
+                                 End Sub, Nothing)
+        Configure("http://localhost:8086/CyraNor")
+        Try
+            Assert.Empty(Click(New MailItem("ann@example.com", "The whole mail.")))
+        Finally
+            listener.Close()
+        End Try
+        Assert.Contains("Response: <CRResponse>Note added", File.ReadAllText(logPath & "\CROutlookLog.txt"))
+    End Sub
+
+    <Fact>
+    Public Sub TextThatACdataSectionCannotHoldArrives()
         Click(New MailItem("ann@example.com", "if a[b[0]]>1 then"))
         Assert.Equal("if a[b[0]]>1 then", TestServer.Notes().Last().Element("Body").Value)
+        outlook.ActiveExplorer.Selection.Clear()
+        Click(New MailItem("ann@example.com", "The whole mail.", "Dear Ann," & Chr(11) & "please call back.", OlEditorType.olEditorWord))
+        Assert.Equal("Dear Ann, please call back.", TestServer.Notes().Last().Element("Body").Value)
     End Sub
 End Class

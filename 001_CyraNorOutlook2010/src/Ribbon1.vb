@@ -37,6 +37,7 @@ Public Class Ribbon1
         strCRNoteType = objReg.GetValue("NoteType")
 
         Dim strLogPath As String = objReg.GetValue("LogPath")
+        objReg.Close()
         Dim boolLog As Boolean = False
 
         ' Logging is on only when LogPath is non-blank. A backslash is appended so the file name
@@ -54,149 +55,148 @@ Public Class Ribbon1
             sw = File.CreateText(strLogPath & "CROutlookLog" & ".txt")
         End If
 
-        If boolLog = True Then sw.WriteLine("URL: " & strCRUrl)
-        If boolLog = True Then sw.WriteLine("CR User ID: " & strCRUserID)
-        If boolLog = True Then sw.WriteLine("Note Type: " & strCRNoteType)
+        Try
+            If boolLog = True Then sw.WriteLine("URL: " & strCRUrl)
+            If boolLog = True Then sw.WriteLine("CR User ID: " & strCRUserID)
+            If boolLog = True Then sw.WriteLine("Note Type: " & strCRNoteType)
 
-        If Len(Trim(strCRUrl)) <= 0 Then
-            MessageBox.Show("CyraNor configuration information has not been entered.", "CyraNor")
-            If boolLog = True Then sw.Close()
-            Exit Sub
-        End If
+            If Len(Trim(strCRUrl)) <= 0 Then
+                MessageBox.Show("CyraNor configuration information has not been entered.", "CyraNor")
+                Exit Sub
+            End If
 
-        If Len(Trim(strCRUserID)) <= 0 Then
-            MessageBox.Show("CyraNor configuration information has not been entered.", "CyraNor")
-            If boolLog = True Then sw.Close()
-            Exit Sub
-        End If
-        If Len(Trim(strPassword)) <= 0 Then
-            MessageBox.Show("CyraNor configuration information has not been entered.", "CyraNor")
-            If boolLog = True Then sw.Close()
-            Exit Sub
-        End If
+            If Len(Trim(strCRUserID)) <= 0 Then
+                MessageBox.Show("CyraNor configuration information has not been entered.", "CyraNor")
+                Exit Sub
+            End If
+            If Len(Trim(strPassword)) <= 0 Then
+                MessageBox.Show("CyraNor configuration information has not been entered.", "CyraNor")
+                Exit Sub
+            End If
 
-        If Len(Trim(strCRNoteType)) <= 0 Then
-            MessageBox.Show("CyraNor configuration information has not been entered.", "CyraNor")
-            If boolLog = True Then sw.Close()
-            Exit Sub
-        End If
-        ' A trailing slash is ensured before the page name is appended. For example, "server/cr"
-        ' becomes "server/cr/Outlook.aspx".
-        If Right(Trim(strCRUrl), 1) <> "/" Then
-            strCRUrl = strCRUrl & "/"
-        End If
-        strCRUrl = strCRUrl & "Outlook.aspx"
+            If Len(Trim(strCRNoteType)) <= 0 Then
+                MessageBox.Show("CyraNor configuration information has not been entered.", "CyraNor")
+                Exit Sub
+            End If
+            ' A trailing slash is ensured before the page name is appended. For example, "server/cr"
+            ' becomes "server/cr/Outlook.aspx".
+            If Right(Trim(strCRUrl), 1) <> "/" Then
+                strCRUrl = strCRUrl & "/"
+            End If
+            strCRUrl = strCRUrl & "Outlook.aspx"
 
 
-        If boolLog = True Then sw.WriteLine("URL (2): " & strCRUrl)
-        oOutlook = ThisAddIn.outApp
-        If boolLog = True Then sw.WriteLine("Item Count: " & oOutlook.ActiveExplorer.Selection.Count.ToString)
+            If boolLog = True Then sw.WriteLine("URL (2): " & strCRUrl)
+            oOutlook = ThisAddIn.outApp
+            If boolLog = True Then sw.WriteLine("Item Count: " & oOutlook.ActiveExplorer.Selection.Count.ToString)
 
-        ' Only a single selected item is handled. Zero or several selected items, or a non-mail
-        ' item, end with no message.
-        If oOutlook.ActiveExplorer.Selection.Count = 1 Then
-            Dim mailItem As Microsoft.Office.Interop.Outlook.MailItem = TryCast(oOutlook.ActiveExplorer.Selection(1), Microsoft.Office.Interop.Outlook.MailItem)
+            ' Only a single selected item is handled. Zero or several selected items, or a non-mail
+            ' item, end with no message.
+            If oOutlook.ActiveExplorer.Selection.Count = 1 Then
+                Dim mailItem As Microsoft.Office.Interop.Outlook.MailItem = TryCast(oOutlook.ActiveExplorer.Selection(1), Microsoft.Office.Interop.Outlook.MailItem)
 
-            If boolLog = True AndAlso mailItem IsNot Nothing Then sw.WriteLine("Mail Item: " & mailItem.ToString)
+                If boolLog = True AndAlso mailItem IsNot Nothing Then sw.WriteLine("Mail Item: " & mailItem.ToString)
 
-            If IsNothing(mailItem) = False Then
-                If boolLog = True Then sw.WriteLine("mailItem OK")
-                Dim bodySelected As String = ""
-                Dim emailType As String = mailItem.GetInspector.EditorType.ToString
-                If boolLog = True Then sw.WriteLine("Email Type: " & emailType)
+                If IsNothing(mailItem) = False Then
+                    If boolLog = True Then sw.WriteLine("mailItem OK")
+                    Dim bodySelected As String = ""
+                    Dim emailType As String = mailItem.GetInspector.EditorType.ToString
+                    If boolLog = True Then sw.WriteLine("Email Type: " & emailType)
 
-                ' Selected text can only be read from HTML and Word editors. Any other editor
-                ' leaves the selection empty, so the whole body is sent.
-                If mailItem.GetInspector.EditorType = Microsoft.Office.Interop.Outlook.OlEditorType.olEditorHTML Then
-                    bodySelected = mailItem.GetInspector.HTMLEditor.Selection.CreateRange.Text
-                ElseIf mailItem.GetInspector.EditorType = Microsoft.Office.Interop.Outlook.OlEditorType.olEditorWord Then
-                    bodySelected = mailItem.GetInspector.WordEditor.Application.Selection.Text
-                Else
-                    MessageBox.Show("Email is not of type HTML or MS Word.  If you have selected particular text, it can't be read. The entire email will be imported.", "CyraNor")
-                End If
+                    ' Selected text can only be read from HTML and Word editors. Any other editor
+                    ' leaves the selection empty, so the whole body is sent.
+                    If mailItem.GetInspector.EditorType = Microsoft.Office.Interop.Outlook.OlEditorType.olEditorHTML Then
+                        bodySelected = mailItem.GetInspector.HTMLEditor.Selection.CreateRange.Text
+                    ElseIf mailItem.GetInspector.EditorType = Microsoft.Office.Interop.Outlook.OlEditorType.olEditorWord Then
+                        bodySelected = mailItem.GetInspector.WordEditor.Application.Selection.Text
+                    Else
+                        MessageBox.Show("Email is not of type HTML or MS Word.  If you have selected particular text, it can't be read. The entire email will be imported.", "CyraNor")
+                    End If
 
-                If boolLog = True Then sw.WriteLine("Selected Text: " & bodySelected & vbCrLf & vbCrLf)
-
-
-                Dim strXML As String = ""
-
-                Dim strEmail As String = ""
-                Dim strEmail2 As String = ""
-                Dim strEmail3 As String = ""
+                    If boolLog = True Then sw.WriteLine("Selected Text: " & bodySelected & vbCrLf & vbCrLf)
 
 
-                Dim strBody As String = ""
+                    Dim strXML As String = ""
 
-                ' Each sender source is read separately, so if one throws it stays empty and the
-                ' others are still tried.
-                Try
-                    strEmail = mailItem.SenderEmailAddress
-                Catch ex As Exception
-                End Try
+                    Dim strEmail As String = ""
+                    Dim strEmail2 As String = ""
+                    Dim strEmail3 As String = ""
 
-                Try
-                    strEmail2 = mailItem.PropertyAccessor.GetProperty("http://schemas.microsoft.com/mapi/proptag/0x0C1F001E")
-                Catch ex As Exception
-                End Try
 
-                Try
-                    strEmail3 = mailItem.Sender.GetExchangeUser.PrimarySmtpAddress
-                Catch ex As Exception
-                End Try
+                    Dim strBody As String = ""
 
-                strBody = mailItem.Body
+                    ' Each sender source is read separately, so if one throws it stays empty and the
+                    ' others are still tried.
+                    Try
+                        strEmail = mailItem.SenderEmailAddress
+                    Catch ex As Exception
+                    End Try
 
-                If boolLog = True Then sw.WriteLine("Sender Email: " & strEmail)
-                If boolLog = True Then sw.WriteLine("Sender Email (2): " & strEmail2)
-                If boolLog = True Then sw.WriteLine("Sender Email (3): " & strEmail3)
-                If boolLog = True Then sw.WriteLine("Email Text: " & strBody & vbCrLf & vbCrLf)
+                    Try
+                        strEmail2 = mailItem.PropertyAccessor.GetProperty("http://schemas.microsoft.com/mapi/proptag/0x0C1F001E")
+                    Catch ex As Exception
+                    End Try
 
-                strXML = strXML & "<CROutlook>"
-                strXML = strXML & "<UserID><![CDATA[" & CDataText(strCRUserID) & "]]></UserID>"
-                strXML = strXML & "<Password><![CDATA[" & CDataText(strPassword) & "]]></Password>"
-                strXML = strXML & "<Email><![CDATA[" & CDataText(strEmail) & "]]></Email>"
-                strXML = strXML & "<Email2><![CDATA[" & CDataText(strEmail2) & "]]></Email2>"
-                strXML = strXML & "<Email3><![CDATA[" & CDataText(strEmail3) & "]]></Email3>"
+                    Try
+                        strEmail3 = mailItem.Sender.GetExchangeUser.PrimarySmtpAddress
+                    Catch ex As Exception
+                    End Try
 
-                ' Selected text wins only when it has more than 5 characters after trimming. A
-                ' stray cursor selection of a few characters sends the whole body instead.
-                If Len(Trim(bodySelected)) > 5 Then
-                    strXML = strXML & "<Body><![CDATA[" & CDataText(bodySelected) & "]]></Body>"
-                Else
-                    strXML = strXML & "<Body><![CDATA[" & CDataText(strBody) & "]]></Body>"
-                End If
+                    strBody = mailItem.Body
 
-                strXML = strXML & "<NoteType><![CDATA[" & CDataText(strCRNoteType) & "]]></NoteType>"
-                strXML = strXML & "</CROutlook>"
-                ' The masked text must match the escaped password exactly as it was embedded, or
-                ' the real password stays in the log.
-                If boolLog = True Then sw.WriteLine("Posted Data: " & strXML.Replace("<Password><![CDATA[" & CDataText(strPassword) & "]]></Password>", "<Password><![CDATA[********]]></Password>") & vbCrLf & vbCrLf)
-                Dim stringReader As New StringReader(strXML)
-                Dim reader As New XmlTextReader(stringReader)
-                Dim doc = New XmlDocument()
-                ' Parsing the built string here means a malformed document throws before anything
-                ' is posted.
-                doc.LoadXml(strXML)
-                Dim strResult As String = PostXMLTransaction(strCRUrl, doc)
+                    If boolLog = True Then sw.WriteLine("Sender Email: " & strEmail)
+                    If boolLog = True Then sw.WriteLine("Sender Email (2): " & strEmail2)
+                    If boolLog = True Then sw.WriteLine("Sender Email (3): " & strEmail3)
+                    If boolLog = True Then sw.WriteLine("Email Text: " & strBody & vbCrLf & vbCrLf)
 
-                If boolLog = True Then sw.WriteLine("Response: " & strResult & vbCrLf & vbCrLf)
-                ' A reply without the tag, including the empty string returned after a failed
-                ' post, shows nothing.
-                If InStr(strResult, "<CRResponse>") > 0 Then
-                    ' The message is the trimmed text between the tags, and 12 is the length of
-                    ' "<CRResponse>". For example, "<CRResponse> Saved </CRResponse>" shows
-                    ' "Saved".
-                    Dim strPageInformation As String = Trim(Mid(strResult, InStr(strResult, "<CRResponse>") + 12, InStr(strResult, "</CRResponse>") - InStr(strResult, "<CRResponse>") - 12))
+                    strXML = strXML & "<CROutlook>"
+                    strXML = strXML & "<UserID><![CDATA[" & CDataText(strCRUserID) & "]]></UserID>"
+                    strXML = strXML & "<Password><![CDATA[" & CDataText(strPassword) & "]]></Password>"
+                    strXML = strXML & "<Email><![CDATA[" & CDataText(strEmail) & "]]></Email>"
+                    strXML = strXML & "<Email2><![CDATA[" & CDataText(strEmail2) & "]]></Email2>"
+                    strXML = strXML & "<Email3><![CDATA[" & CDataText(strEmail3) & "]]></Email3>"
 
-                    MessageBox.Show(strPageInformation, "CyraNor")
+                    ' Selected text wins only when it has more than 5 characters after trimming. A
+                    ' stray cursor selection of a few characters sends the whole body instead.
+                    If Len(Trim(bodySelected)) > 5 Then
+                        strXML = strXML & "<Body><![CDATA[" & CDataText(bodySelected) & "]]></Body>"
+                    Else
+                        strXML = strXML & "<Body><![CDATA[" & CDataText(strBody) & "]]></Body>"
+                    End If
+
+                    strXML = strXML & "<NoteType><![CDATA[" & CDataText(strCRNoteType) & "]]></NoteType>"
+                    strXML = strXML & "</CROutlook>"
+                    ' The masked text must match the escaped password exactly as it was embedded, or
+                    ' the real password stays in the log.
+                    If boolLog = True Then sw.WriteLine("Posted Data: " & strXML.Replace("<Password><![CDATA[" & CDataText(strPassword) & "]]></Password>", "<Password><![CDATA[********]]></Password>") & vbCrLf & vbCrLf)
+                    Dim stringReader As New StringReader(strXML)
+                    Dim reader As New XmlTextReader(stringReader)
+                    Dim doc = New XmlDocument()
+                    ' Parsing the built string here means a malformed document throws before anything
+                    ' is posted.
+                    doc.LoadXml(strXML)
+                    Dim strResult As String = PostXMLTransaction(strCRUrl, doc)
+
+                    If boolLog = True Then sw.WriteLine("Response: " & strResult & vbCrLf & vbCrLf)
+                    ' A reply without both tags, including the empty string returned after a failed
+                    ' post or a reply cut off before "</CRResponse>", shows nothing.
+                    If InStr(strResult, "<CRResponse>") > 0 AndAlso InStr(strResult, "</CRResponse>") > InStr(strResult, "<CRResponse>") Then
+                        ' The message is the trimmed text between the tags, and 12 is the length of
+                        ' "<CRResponse>". For example, "<CRResponse> Saved </CRResponse>" shows
+                        ' "Saved".
+                        Dim strPageInformation As String = Trim(Mid(strResult, InStr(strResult, "<CRResponse>") + 12, InStr(strResult, "</CRResponse>") - InStr(strResult, "<CRResponse>") - 12))
+
+                        MessageBox.Show(strPageInformation, "CyraNor")
+                    End If
                 End If
             End If
-        End If
 
-        If boolLog = True Then
-            sw.Close()
-            sw = Nothing
-        End If
+        Finally
+            If boolLog = True Then
+                sw.Close()
+                sw = Nothing
+            End If
+        End Try
     End Sub
     ''' <summary>
     ''' Prepares a value for use inside a CDATA section. A Nothing value becomes an empty string, so
@@ -206,7 +206,9 @@ Public Class Ribbon1
         If value Is Nothing Then Return ""
         ' A CDATA section cannot contain "]]>", so each occurrence is split across two sections.
         ' For example, "a]]>b" becomes "a]]]]><![CDATA[>b", which a parser reads back as "a]]>b".
-        Return value.Replace("]]>", "]]]]><![CDATA[>")
+        ' Control characters that XML cannot hold, such as the line break (Chr(11)) in Word's
+        ' selected text, become spaces.
+        Return System.Text.RegularExpressions.Regex.Replace(value, "[\x00-\x08\x0B\x0C\x0E-\x1F]", " ").Replace("]]>", "]]]]><![CDATA[>")
     End Function
 
     ''' <summary>
