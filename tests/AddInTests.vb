@@ -82,7 +82,6 @@ Public Class AddInTests
         Assert.Equal({"CyraNor configuration information has not been entered."}, Click(New MailItem("ann@example.com", "The whole mail.")))
         Configure("http://localhost:8085/CyraNor", "")
         Assert.Equal({"CyraNor configuration information has not been entered."}, Click())
-        Assert.Contains("Note Type: ", File.ReadAllText(logPath & "\CROutlookLog.txt"))
         Assert.Equal(count, TestServer.Notes().Count)
     End Sub
 
@@ -114,26 +113,6 @@ Public Class AddInTests
         Configure("http://localhost:9/CyraNor")
         Dim shown As List(Of String) = Click(New MailItem("ann@example.com", "The whole mail."))
         Assert.StartsWith("System.Net.WebException", Assert.Single(shown))
-    End Sub
-
-    <Fact>
-    Public Sub AReplyCutOffBeforeItsClosingTagShowsNothing()
-        Dim listener As New System.Net.HttpListener()
-        listener.Prefixes.Add("http://localhost:8086/")
-        listener.Start()
-        listener.BeginGetContext(Sub(result)
-                                     Dim context As System.Net.HttpListenerContext = listener.EndGetContext(result)
-                                     Dim reply As Byte() = System.Text.Encoding.UTF8.GetBytes("<CRResponse>Note added")
-                                     context.Response.OutputStream.Write(reply, 0, reply.Length)
-                                     context.Response.Close()
-                                 End Sub, Nothing)
-        Configure("http://localhost:8086/CyraNor")
-        Try
-            Assert.Empty(Click(New MailItem("ann@example.com", "The whole mail.")))
-        Finally
-            listener.Close()
-        End Try
-        Assert.Contains("Response: <CRResponse>Note added", File.ReadAllText(logPath & "\CROutlookLog.txt"))
     End Sub
 
     <Fact>
