@@ -169,8 +169,6 @@ Public Class Ribbon1
                     ' The masked text must match the escaped password exactly as it was embedded, or
                     ' the real password stays in the log.
                     If boolLog = True Then sw.WriteLine("Posted Data: " & strXML.Replace("<Password><![CDATA[" & CDataText(strPassword) & "]]></Password>", "<Password><![CDATA[********]]></Password>") & vbCrLf & vbCrLf)
-                    Dim stringReader As New StringReader(strXML)
-                    Dim reader As New XmlTextReader(stringReader)
                     Dim doc = New XmlDocument()
                     ' Parsing the built string here means a malformed document throws before anything
                     ' is posted.
@@ -222,8 +220,6 @@ Public Class Ribbon1
         Dim responseData As String = ""
 
         Dim ResponseStream As Stream = Nothing
-        Dim objReader As XmlTextReader = Nothing
-        Dim objResponseInfo As Object = ""
 
         Dim strData As String = ""
         strData = v_objXMLDoc.InnerXml
@@ -265,7 +261,6 @@ Public Class Ribbon1
             response.Close()
 
 
-            objReader = Nothing
             streamWriter = Nothing
             ResponseStream = Nothing
             response = Nothing
